@@ -806,7 +806,7 @@ Public Class FrmMapaCCL50
 
         worksheet.Range("A6:A6").Value = "Data: " & Format(Now, "dd-MM-yyyy")
         iHeaderRow = 8
-        iLastRownum = (dtDetalheImp.Rows.Count + iHeaderRow - 1)
+        iLastRownum = (dtDetalheImp.Rows.Count + iHeaderRow)
 
         ' The code and description columns are formatted as text so codes are not read as numbers.
         worksheet.Range("A" & iHeaderRow & ":A" & iLastRownum).NumberFormat = "@"
