@@ -28,14 +28,11 @@ Namespace Syncfusion.Windows.Forms.Grid
 
     Public Enum GridHorizontalAlignment
         Left = StringAlignment.Near
-        Center = StringAlignment.Center
         Right = StringAlignment.Far
     End Enum
 
     Public Enum GridVerticalAlignment
-        Top = StringAlignment.Near
         Middle = StringAlignment.Center
-        Bottom = StringAlignment.Far
     End Enum
 
     <Flags>
