@@ -19,8 +19,9 @@ Public Class CL_Dados
 
             DtTemp = oDados.DataTable_Get(sSQL)
 
-            ' Returns True when the table is absent (no row, or a count of 0). It returns False
-            ' when the table exists and also when the query throws.
+            ' Returns True when the table is absent (no row, or a count of 0), and also when the
+            ' query throws, so that the table's creation is still tried. It returns False when the
+            ' table exists.
             If DtTemp.Rows.Count = 0 Then
                 Return True
             Else
@@ -35,7 +36,7 @@ Public Class CL_Dados
 
         Catch ex As Exception
             DtTemp = Nothing
-            Return False
+            Return True
         End Try
     End Function
 
@@ -428,8 +429,9 @@ Public Class CL_Dados
         sSQL = "Insert Into  isi_TempCCFinal (Centro_Conta,Descr,ValorD,ValorC,Saldo,Id) "
 
         ' Saldo is computed by SQL from the two literals. For example, 150.00 and 40.00 become
-        ' "150.00-40.00", which stores 110.00.
-        sSQL &= " Values('" & TextoSQL(sConta) & "','" & TextoSQL(sDescr) & "'," & Replace(dValorD, ",", ".") & " ," & Replace(dValorC, ",", ".") & "," & Replace(dValorD, ",", ".") & "-" & Replace(dValorC, ",", ".") & " ," & ix & ") "
+        ' "150.00-(40.00)", which stores 110.00. The parentheses keep a negative credit from
+        ' forming "--", which T-SQL reads as the start of a comment.
+        sSQL &= " Values('" & TextoSQL(sConta) & "','" & TextoSQL(sDescr) & "'," & Replace(dValorD, ",", ".") & " ," & Replace(dValorC, ",", ".") & "," & Replace(dValorD, ",", ".") & "-(" & Replace(dValorC, ",", ".") & ") ," & ix & ") "
 
         aSQL.Add(sSQL)
 

@@ -662,6 +662,7 @@ Public Class FrmMapaCCL50
         e.Graphics.DrawString(sTexto, captionFontObj, oBrush, New RectangleF(rect.Location.X + 10, rect.Location.Y + 10, e.DrawRectangle.Width, e.DrawRectangle.Height), captionFormat)
         captionFontObj.Dispose()
         captionFormat.Dispose()
+        oBrush.Dispose()
 
     End Sub
 
