@@ -44,11 +44,11 @@ Public Class FrmMapaCCL50
         Me.KeyPreview = True
 
         '---------------------------------------------------------------------
-        'CRIAR DIRECTORIA DE SUPORTE DOS ICHEIROS LOCAIS, LOG'S E DEFINIÇÕES
+        'CRIAR DIRECTORIA DE SUPORTE DOS FICHEIROS LOCAIS, LOG'S E DEFINIÇÕES
         '---------------------------------------------------------------------
-        Dim IBasee As New Geral.Base
-        Call IBasee.Directoria_Criar(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\Lorveno")
-        IBasee = Nothing
+        Dim myBaseDirectoria As New Geral.Base
+        Call myBaseDirectoria.Directoria_Criar(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\Lorveno")
+        myBaseDirectoria = Nothing
 
         'NOME DO FICHEIRO DE CONFIGURACAO
         sFicheiroIni = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\LORVENO\isiMapaCCL50.isi"
@@ -71,9 +71,9 @@ Public Class FrmMapaCCL50
         Dim sSqlPassword As String = String.Empty
         Dim sBaseDados As String = String.Empty
 
-        Dim ss As New Geral.ini
+        Dim myIni As New Geral.ini
 
-        ss.FicheiroIni = sFicheiroIni
+        myIni.FicheiroIni = sFicheiroIni
         ' Connection settings are requested when the ini file is missing or any of its four SQL
         ' keys is empty. If that setup fails, End stops the whole application at once.
         If File.Exists(Variaveis.mySession.FicheiroIni.ToString) = False Then
@@ -83,7 +83,7 @@ Public Class FrmMapaCCL50
                 End
             End If
         Else
-            If ss.Ler("SQL", "Servidor") = "" Or ss.Ler("Sql", "Username") = "" Or ss.Ler("Sql", "Password") = "" Or ss.Ler("Sql", "Empresa") = "" Then
+            If myIni.Ler("SQL", "Servidor") = "" Or myIni.Ler("Sql", "Username") = "" Or myIni.Ler("Sql", "Password") = "" Or myIni.Ler("Sql", "Empresa") = "" Then
                 Dim myBaseLig As New Geral.Base
                 If myBaseLig.Ligacaodados_Criar(Variaveis.mySession.FicheiroIni.ToString) = False Then
                     myBaseLig = Nothing
@@ -108,9 +108,9 @@ Public Class FrmMapaCCL50
         End If
         IBase = Nothing
 
-        Dim WW As New Geral.Sistema
+        Dim mySistema As New Geral.Sistema
 
-        WW = Nothing
+        mySistema = Nothing
         IBase = Nothing
 
     End Sub
