@@ -371,11 +371,11 @@ Public Class FrmMapaCCL50
         If Rec.Rows.Count > 0 Then
             For Each row As DataRow In Rec.Rows
 
-                Dim Tipo As Object = row("Mov")
+                Dim Mov As Object = row("Mov")
 
                 ' Mov is compared late-bound as Object. "O" and "C" are centre lines, "T" is a
                 ' class total and "M" is an account, and any other code writes nothing.
-                If Tipo = "O" OrElse Tipo = "C" Then
+                If Mov = "O" OrElse Mov = "C" Then
 
                     fValorD = row("ValorD")
                     fValorC = row("ValorC")
@@ -383,16 +383,16 @@ Public Class FrmMapaCCL50
                     Ordem = Ordem + 1
 
                     Dim CC1 As String
-                    Dim conta1 As String
+                    Dim DescrCC1 As String
 
                     CC1 = row("CCeCu1")
-                    conta1 = row("DescrCC")
+                    DescrCC1 = row("DescrCC")
 
                     ' Mid cuts the code to at most 20 characters and the description to at most
                     ' 80. Shorter text passes unchanged.
-                    oDados.GravaFinal(Mid(CC1, 1, 20), Mid(conta1, 1, 80), fValorD, fValorC, Ordem)
+                    oDados.GravaFinal(Mid(CC1, 1, 20), Mid(DescrCC1, 1, 80), fValorD, fValorC, Ordem)
 
-                ElseIf Tipo = "T" Then
+                ElseIf Mov = "T" Then
 
                     ' A class total takes three order numbers: a blank line, the total and another
                     ' blank line.
@@ -428,7 +428,7 @@ Public Class FrmMapaCCL50
 
                     oDados.GravaFinal(Mid(Cc, 1, 20), Mid(Descricao, 1, 80), fValorD, fValorC, Ordem)
 
-                ElseIf Tipo = "M" Then
+                ElseIf Mov = "M" Then
 
                     fValorD = row("ValorD")
                     fValorC = row("ValorC")
@@ -670,9 +670,9 @@ Public Class FrmMapaCCL50
 
         Dim rect As Rectangle = e.DrawRectangle
 
-        Dim frm As StringFormat = New StringFormat()
-        frm.LineAlignment = StringAlignment.Center
-        frm.Alignment = StringAlignment.Center
+        Dim footerFormat As StringFormat = New StringFormat()
+        footerFormat.LineAlignment = StringAlignment.Center
+        footerFormat.Alignment = StringAlignment.Center
 
         Dim fnt As Font = New Font("Arial", 8)
 
@@ -680,14 +680,14 @@ Public Class FrmMapaCCL50
 
         ' The page number and page count are centred in the footer. The print date goes to the
         ' bottom right.
-        e.Graphics.DrawString(String.Format("Pág. {0} de {1}", e.PageNumber, e.PageCount), fnt, brush, GridUtil.CenterPoint(rect), frm)
+        e.Graphics.DrawString(String.Format("Pág. {0} de {1}", e.PageNumber, e.PageCount), fnt, brush, GridUtil.CenterPoint(rect), footerFormat)
 
-        frm.LineAlignment = StringAlignment.Far
-        frm.Alignment = StringAlignment.Far
+        footerFormat.LineAlignment = StringAlignment.Far
+        footerFormat.Alignment = StringAlignment.Far
 
-        e.Graphics.DrawString(String.Format("Data: {0}", Date.Now), fnt, brush, New Point(rect.Right - 100, rect.Bottom - 20), frm)
+        e.Graphics.DrawString(String.Format("Data: {0}", Date.Now), fnt, brush, New Point(rect.Right - 100, rect.Bottom - 20), footerFormat)
 
-        frm.Dispose()
+        footerFormat.Dispose()
         fnt.Dispose()
         brush.Dispose()
 
