@@ -15,7 +15,7 @@ Public Class CL_Dados
             sSQL &= " WHERE        (TABLE_TYPE = 'BASE TABLE') AND (TABLE_NAME = 'isi_TempCCFinal')"
 
             oDados = New AcessoDados
-            oDados.ConectionString = mySession.ConnectionString.ToString
+            oDados.ConectionString = mySession.ConnectionString
 
             DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -63,7 +63,7 @@ Public Class CL_Dados
 
         aSQL.Add(sSQL)
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -88,7 +88,7 @@ Public Class CL_Dados
 
         aSQL.Add(sSQL)
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -138,7 +138,7 @@ Public Class CL_Dados
         aSQL.Add(sSQL)
 
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -157,7 +157,7 @@ Public Class CL_Dados
         sSQL = "Select CCeCu1 from isi_TempCC Group By CCeCu1"
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -174,7 +174,7 @@ Public Class CL_Dados
         sSQL = "Select * from CenCu where CCeCu='" & TextoSQL(sCC) & "' "
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -191,7 +191,7 @@ Public Class CL_Dados
         sSQL = "Select * from isi_TempCC where CCeCu1='" & TextoSQL(sCC) & "' "
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -216,7 +216,7 @@ Public Class CL_Dados
         aSQL.Add(sSQL)
 
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -234,7 +234,7 @@ Public Class CL_Dados
         sSQL = "select  CCeCU1,sum(ValorD) as ValorD,sum(ValorC) as ValorC From isi_TempCC where Mov='M' group by CCeCu1"
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -251,7 +251,7 @@ Public Class CL_Dados
         sSQL = "Select * from isi_TempCC where CCeCu1='" & TextoSQL(sCC) & "' and Mov='O'"
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -277,7 +277,7 @@ Public Class CL_Dados
 
         aSQL.Add(sSQL)
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -296,7 +296,7 @@ Public Class CL_Dados
         sSQL = sSQL & " where Mov='M'  group by CCeCu1,DescrCC order by CCeCu1"
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -320,7 +320,7 @@ Public Class CL_Dados
         aSQL.Add(sSQL)
 
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -343,7 +343,7 @@ Public Class CL_Dados
         sSQL &= " Order by CCeCu1"
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -367,7 +367,7 @@ Public Class CL_Dados
         aSQL.Add(sSQL)
 
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -389,7 +389,7 @@ Public Class CL_Dados
 
         aSQL.Add(sSQL)
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -410,7 +410,7 @@ Public Class CL_Dados
         sSQL = "Select * from isi_TempCC  order by CCeCu1,Tipo,CConta"
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -436,7 +436,7 @@ Public Class CL_Dados
         aSQL.Add(sSQL)
 
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 
@@ -456,7 +456,7 @@ Public Class CL_Dados
         sSQL = "Select Centro_Conta as 'Centro/Conta',Descr as 'Descrição',ValorD as 'Débito',ValorC as 'Crédito',Saldo as Saldo from isi_TempCCFinal  order by Id"
 
         oDados = New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         DtTemp = oDados.DataTable_Get(sSQL)
 
@@ -477,7 +477,7 @@ Public Class CL_Dados
 
         aSQL.Add(sSQL)
         Dim oDados As New AcessoDados
-        oDados.ConectionString = mySession.ConnectionString.ToString
+        oDados.ConectionString = mySession.ConnectionString
 
         bValida = oDados.ExecutaSqlEmTransacao(aSQL)
 

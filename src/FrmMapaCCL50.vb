@@ -76,16 +76,16 @@ Public Class FrmMapaCCL50
         myIni.FicheiroIni = sFicheiroIni
         ' Connection settings are requested when the ini file is missing or any of its four SQL
         ' keys is empty. If that setup fails, End stops the whole application at once.
-        If File.Exists(Variaveis.mySession.FicheiroIni.ToString) = False Then
+        If File.Exists(Variaveis.mySession.FicheiroIni) = False Then
             Dim myBaseLig As New Geral.Base
-            If myBaseLig.Ligacaodados_Criar(Variaveis.mySession.FicheiroIni.ToString) = False Then
+            If myBaseLig.Ligacaodados_Criar(Variaveis.mySession.FicheiroIni) = False Then
                 myBaseLig = Nothing
                 End
             End If
         Else
             If myIni.Ler("SQL", "Servidor") = "" Or myIni.Ler("Sql", "Username") = "" Or myIni.Ler("Sql", "Password") = "" Or myIni.Ler("Sql", "Empresa") = "" Then
                 Dim myBaseLig As New Geral.Base
-                If myBaseLig.Ligacaodados_Criar(Variaveis.mySession.FicheiroIni.ToString) = False Then
+                If myBaseLig.Ligacaodados_Criar(Variaveis.mySession.FicheiroIni) = False Then
                     myBaseLig = Nothing
                     End
                 End If
@@ -94,12 +94,12 @@ Public Class FrmMapaCCL50
 
 
         Dim IBase As New Geral.Base
-        If IBase.LigacaoBaseDados(sConnectionString, sServidor, sSqlUser, sSqlPassword, sBaseDados, Variaveis.mySession.FicheiroIni.ToString) Then
+        If IBase.LigacaoBaseDados(sConnectionString, sServidor, sSqlUser, sSqlPassword, sBaseDados, Variaveis.mySession.FicheiroIni) Then
             With Variaveis.mySession
                 .ConnectionString = sConnectionString
-                .Servidor = sServidor.ToString
-                .SqlUser = sSqlUser.ToString
-                .SqlPassword = sSqlPassword.ToString
+                .Servidor = sServidor
+                .SqlUser = sSqlUser
+                .SqlPassword = sSqlPassword
                 .NomeBaseDados = sBaseDados
                 ' From here on the session's ini path points to a different file from the one just
                 ' read.
