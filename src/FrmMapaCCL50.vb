@@ -111,7 +111,6 @@ Public Class FrmMapaCCL50
         Dim mySistema As New Geral.Sistema
 
         mySistema = Nothing
-        IBase = Nothing
 
     End Sub
 
@@ -636,7 +635,6 @@ Public Class FrmMapaCCL50
         'por conta, por cc
 
         Dim rect As Rectangle = e.DrawRectangle
-        Dim layoutArea As New SizeF(rect.Width \ 3, rect.Height * 0.8F)
 
         Dim captionColor As Color = Color.Black
 
