@@ -158,7 +158,7 @@ Public Class FrmMapaCCL50
             Call Print_MBA(1)
 
         Else
-            MsgBox("Não existe informação para as condições solicitadas!", MsgBoxStyle.Information, "MapaCCL50")
+            MsgBox("Não existe informação para as condições solicitadas!", MsgBoxStyle.Information, sNomeAplicacao)
         End If
 
         ' The selectors are reset after every attempt, whether or not it succeeded.
@@ -712,7 +712,7 @@ Public Class FrmMapaCCL50
                 Process.Start(sFichExcel, 1)
             End If
         Else
-            MsgBox("Não existe informação para as condições solicitadas!", MsgBoxStyle.Information, "MapaCCL50")
+            MsgBox("Não existe informação para as condições solicitadas!", MsgBoxStyle.Information, sNomeAplicacao)
         End If
 
         Call Bt_cancelar_Click(sender, e)
