@@ -9,6 +9,6 @@ Module Variaveis
     Public Const iNumeroAplicacao As Integer = 28
 
     Public myboxAlertBackColor As Color = System.Drawing.Color.FromArgb(0, 115, 198)
-    Public myboxAlertForekColor As Color = Color.White
+    Public myboxAlertForeColor As Color = Color.White
 
 End Module
