@@ -130,8 +130,8 @@ Public Class CL_Dados
         ' no time part, it means midnight, so later times on that day are excluded.
         sSQL &= " where g.Data >= Convert(DateTime, '" & TextoSQL(sDataIn) & "', 102) and  g.Data <= Convert(DateTime, '" & TextoSQL(sDataF) & "', 102) "
         sSQL &= " Group By a.CCeCu1,cc.Descr,a.CConta,c.Descr"
-        ' SELECT INTO does not keep this order in the stored table. Every reader orders its own
-        ' query.
+        ' SELECT INTO does not keep this order in the stored table. Every reader whose order
+        ' matters orders its own query.
         sSQL &= " order by a.CCeCu1,a.CConta"
 
 

@@ -323,8 +323,8 @@ Public Class FrmMapaCCL50
         If Rec_Temp.Rows.Count > 0 Then
             For Each row As DataRow In Rec_Temp.Rows
 
-                ' Every temporary row is copied with its centre, description and both amounts,
-                ' after the roll-ups are complete.
+                ' Each centre's summed movement rows become its total row ('C'), with its
+                ' description and both amounts.
                 oDados.GravaValores_C(row("CCeCU1"), row("DescrCC"), row("ValorD"), row("ValorC"))
 
             Next
@@ -337,8 +337,8 @@ Public Class FrmMapaCCL50
         If Rec_Temp.Rows.Count > 0 Then
             For Each row As DataRow In Rec_Temp.Rows
 
-                ' Class totals are written last, so they are based on the values already rolled
-                ' up.
+                ' Class totals are summed from the movement rows ('M') alone, so the roll-up and
+                ' total rows written above are not counted in them.
                 oDados.GravaClasse(row("CCeCU1"), row("Classe"), row("ValorD"), row("ValorC"))
 
             Next
