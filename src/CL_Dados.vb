@@ -73,7 +73,7 @@ Public Class CL_Dados
 
     End Function
 
-    Public Function ApagaTabelaTemp()
+    Public Function ApagaTabelaTemp() As Boolean
 
         Dim sSQL As String = String.Empty
         Dim bValida As Boolean = False
@@ -97,7 +97,7 @@ Public Class CL_Dados
         Return bValida
     End Function
 
-    Public Function GravaTabelaTemp(sDataIn As String, sDataF As String)
+    Public Function GravaTabelaTemp(sDataIn As String, sDataF As String) As Boolean
         Dim sSQL As String = String.Empty
         Dim bValida As Boolean = False
 
